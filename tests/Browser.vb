@@ -2,6 +2,8 @@
 ' every enabled field's current value, __VIEWSTATE and __EVENTVALIDATION among them, and the
 ' clicked button's name or the __EVENTTARGET of an auto-postback control.
 Public Class Browser
+    ' The rest of a tag, whose quoted attribute values may hold '>'.
+    Private Const Rest As String = "(?:[^>""]|""[^""]*"")*"
     Private ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
     Public Html As String
     Public Url As Uri
@@ -21,7 +23,7 @@ Public Class Browser
     End Sub
 
     Public Sub Click(ByVal button As String)
-        Dim tag As Match = Regex.Match(Html, "<input[^>]*name=""" & Regex.Escape(button) & """[^>]*>")
+        Dim tag As Match = Regex.Match(Html, "<input" & Rest & "name=""" & Regex.Escape(button) & """" & Rest & ">")
         Assert.True(tag.Success AndAlso Not tag.Value.Contains("disabled"), button & " is not an enabled button")
         Post(New KeyValuePair(Of String, String)(button, Attr(tag.Value, "value")), "", "")
     End Sub
@@ -37,9 +39,9 @@ Public Class Browser
     End Sub
 
     Private Sub Post(ByVal button As KeyValuePair(Of String, String)?, ByVal target As String, ByVal argument As String)
+        Fields("__EVENTTARGET") = target
+        Fields("__EVENTARGUMENT") = argument
         Dim form As New List(Of KeyValuePair(Of String, String))(Fields)
-        form.Add(New KeyValuePair(Of String, String)("__EVENTTARGET", target))
-        form.Add(New KeyValuePair(Of String, String)("__EVENTARGUMENT", argument))
         If button.HasValue Then form.Add(button.Value)
         Load(Client.PostAsync(Url, New FormUrlEncodedContent(form)).Result)
     End Sub
@@ -48,11 +50,11 @@ Public Class Browser
         Html = response.Content.ReadAsStringAsync().Result
         Url = response.RequestMessage.RequestUri
         Fields = New Dictionary(Of String, String)
-        For Each tag As Match In Regex.Matches(Html, "<input[^>]*>")
+        For Each tag As Match In Regex.Matches(Html, "<input" & Rest & ">")
             If Not Regex.IsMatch(Attr(tag.Value, "type"), "^(text|password|hidden)$") OrElse tag.Value.Contains("disabled=") Then Continue For
             Fields(Attr(tag.Value, "name")) = Attr(tag.Value, "value")
         Next
-        For Each tag As Match In Regex.Matches(Html, "<textarea([^>]*)>\r?\n?(.*?)</textarea>", RegexOptions.Singleline)
+        For Each tag As Match In Regex.Matches(Html, "<textarea(" & Rest & ")>\r?\n?(.*?)</textarea>", RegexOptions.Singleline)
             If Not tag.Groups(1).Value.Contains("disabled=") Then Fields(Attr(tag.Value, "name")) = WebUtility.HtmlDecode(tag.Groups(2).Value)
         Next
         For Each tag As Match In Regex.Matches(Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
@@ -71,13 +73,13 @@ Public Class Browser
 
     ' The text that a control with this id shows: an input's value, a textarea's or label's text.
     Public Function Value(ByVal id As String) As String
-        Dim tag As Match = Regex.Match(Html, "<(input|textarea|span|a)[^>]*id=""" & id & """[^>]*>(.*?)</\1>|<input[^>]*id=""" & id & """[^>]*>", RegexOptions.Singleline)
+        Dim tag As Match = Regex.Match(Html, "<input" & Rest & "id=""" & id & """" & Rest & ">|<(textarea|span|a)" & Rest & "id=""" & id & """" & Rest & ">(.*?)</\1>", RegexOptions.Singleline)
         If tag.Value.StartsWith("<input") Then Return Attr(tag.Value, "value")
         Return WebUtility.HtmlDecode(Regex.Replace(tag.Groups(2).Value, "^\r?\n", ""))
     End Function
 
     Public Function Enabled(ByVal id As String) As Boolean
-        Dim tag As Match = Regex.Match(Html, "<\w+[^>]*id=""" & id & """[^>]*>")
+        Dim tag As Match = Regex.Match(Html, "<\w+" & Rest & "id=""" & id & """" & Rest & ">")
         Assert.True(tag.Success, id & " is not on the page")
         Return Not tag.Value.Contains("disabled=")
     End Function
