@@ -65,7 +65,7 @@ Partial Public Class reportmain
 
     ''' <summary>
     ''' Picks the field names for the report at CRReport's position. All four cases give the same
-    ''' five captions and filter fields, and differ only in the ID field (DataID) and the date field
+    ''' seven captions and filter fields, and differ only in the ID field (DataID) and the date field
     ''' (DataDate). For example, position 2 filters IDs on {PaymentMast.PayID} and dates on
     ''' {PaymentMast.PayDate}. For any other position ListCombo and the hidden fields keep their
     ''' previous contents.
@@ -79,6 +79,8 @@ Partial Public Class reportmain
                 ListCombo.Items.Add("Get Know")
                 ListCombo.Items.Add("Loan Status")
                 ListCombo.Items.Add("Company Category")
+                ListCombo.Items.Add("Race")
+                ListCombo.Items.Add("Area Code")
 
                 ' Item order is a contract. BtnPrint_Click pairs getList1 with Items(0), getList2
                 ' with Items(1) and so on, and ShowMV picks the view from the caption text.
@@ -89,6 +91,8 @@ Partial Public Class reportmain
                 ListCombo.Items(2).Value = "{LoanMast.AdvertiseID}"
                 ListCombo.Items(3).Value = "{LoanMast.LoanGroupID}"
                 ListCombo.Items(4).Value = "{CustMast.CompCatCode}"
+                ListCombo.Items(5).Value = "{CustMast.CustRaceID}"
+                ListCombo.Items(6).Value = "{CustMast.AreaCode}"
                 ' The field names are kept in TextBox controls, so they travel with the page and
                 ' come back from the browser on postback. That is why BtnPrint_Click checks them
                 ' with IsFieldName before building the formula.
@@ -101,12 +105,16 @@ Partial Public Class reportmain
                 ListCombo.Items.Add("Get Know")
                 ListCombo.Items.Add("Loan Status")
                 ListCombo.Items.Add("Company Category")
+                ListCombo.Items.Add("Race")
+                ListCombo.Items.Add("Area Code")
 
                 ListCombo.Items(0).Value = "{LoanMast.CompCode}"
                 ListCombo.Items(1).Value = "{LoanMast.LoanTypeID}"
                 ListCombo.Items(2).Value = "{LoanMast.AdvertiseID}"
                 ListCombo.Items(3).Value = "{LoanMast.LoanGroupID}"
                 ListCombo.Items(4).Value = "{CustMast.CompCatCode}"
+                ListCombo.Items(5).Value = "{CustMast.CustRaceID}"
+                ListCombo.Items(6).Value = "{CustMast.AreaCode}"
                 DataID.Text = "{LoanMast.LoanID}"
                 DataDate.Text = "{LoanMast.TrxDate}"
             Case 2
@@ -116,12 +124,16 @@ Partial Public Class reportmain
                 ListCombo.Items.Add("Get Know")
                 ListCombo.Items.Add("Loan Status")
                 ListCombo.Items.Add("Company Category")
+                ListCombo.Items.Add("Race")
+                ListCombo.Items.Add("Area Code")
 
                 ListCombo.Items(0).Value = "{LoanMast.CompCode}"
                 ListCombo.Items(1).Value = "{LoanMast.LoanTypeID}"
                 ListCombo.Items(2).Value = "{LoanMast.AdvertiseID}"
                 ListCombo.Items(3).Value = "{LoanMast.LoanGroupID}"
                 ListCombo.Items(4).Value = "{CustMast.CompCatCode}"
+                ListCombo.Items(5).Value = "{CustMast.CustRaceID}"
+                ListCombo.Items(6).Value = "{CustMast.AreaCode}"
                 DataID.Text = "{PaymentMast.PayID}"
                 DataDate.Text = "{PaymentMast.PayDate}"
             Case 3
@@ -131,12 +143,16 @@ Partial Public Class reportmain
                 ListCombo.Items.Add("Get Know")
                 ListCombo.Items.Add("Loan Status")
                 ListCombo.Items.Add("Company Category")
+                ListCombo.Items.Add("Race")
+                ListCombo.Items.Add("Area Code")
 
                 ListCombo.Items(0).Value = "{LoanMast.CompCode}"
                 ListCombo.Items(1).Value = "{LoanMast.LoanTypeID}"
                 ListCombo.Items(2).Value = "{LoanMast.AdvertiseID}"
                 ListCombo.Items(3).Value = "{LoanMast.LoanGroupID}"
                 ListCombo.Items(4).Value = "{CustMast.CompCatCode}"
+                ListCombo.Items(5).Value = "{CustMast.CustRaceID}"
+                ListCombo.Items(6).Value = "{CustMast.AreaCode}"
                 DataID.Text = "{LoanMast.LoanID}"
                 DataDate.Text = "{LoanMast.NextDueDate}"
         End Select
@@ -285,7 +301,7 @@ Partial Public Class reportmain
     ''' <summary>
     ''' Enables all four move buttons up front, so a restriction applied for the company view does
     ''' not stay in place after switching categories. The "Race" and "Area Code" captions map to
-    ''' views 5 and 6, but ChangeReportList adds only the first five captions.
+    ''' views 5 and 6.
     ''' </summary>
     Private Sub ShowMV()
         BtnIn.Enabled = True
