@@ -97,8 +97,9 @@ Public Class CustomerTests
         b.Fields("txtSearch") = ""
         b.Click("BtnSearch")
         Assert.DoesNotContain("search result for ()", b.Html)
-        b = Search("xyz")
-        Assert.Equal("no result for (xyz)", b.Value("lblNoResult"))
+        b = Search("x'yz%")
+        Assert.Equal("no result for (x'yz%)", b.Value("lblNoResult"))
+        Assert.Equal("", b.Value("errTxt"))
     End Sub
 
     <Fact>
