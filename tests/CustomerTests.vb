@@ -63,6 +63,8 @@ Public Class CustomerTests
         b = Customer("C002")
         Assert.Equal("Customer have no loan", b.Value("errTxt"))
         Assert.Equal("Lim Mei Ling|", b.Value("CustName") & "|" & b.Value("LoanID"))
+        b = Customer("C101")
+        Assert.Equal("Lee Ali||Customer have no loan", b.Value("CustName") & "|" & b.Value("CustNickName") & "|" & b.Value("errTxt"))
     End Sub
 
     <Fact>
@@ -109,6 +111,11 @@ Public Class CustomerTests
         Assert.Equal("Lee Kumar,Lee Lina", Names(b))
         b.Change("PageControl", "20")
         Assert.Equal(12, Regex.Matches(b.Html, "<td>Lee \w+</td>").Count)
+        b = Search("Yap")
+        b.Change("PageControl", "20")
+        Assert.Equal({"1", "2", "3"}, b.Options("ddPage"))
+        b.Change("ddPage", "3")
+        Assert.Equal(1, Regex.Matches(b.Html, "<td>Yap \d+</td>").Count)
     End Sub
 
     <Fact>

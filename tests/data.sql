@@ -12,7 +12,7 @@ INSERT INTO CustRaceMast VALUES ('CHI'), ('MAL');
 INSERT INTO AreaMast VALUES ('A01'), ('A02');
 INSERT INTO CustMast (CustID, CustName, CustNickName, CustNIC, CustAdd1, CustAdd2, CustAdd3, CustTel1, CustTel2, CustHP1, CustHP2, Pic1, TrxDate, TotLoan, TotLoanBal) VALUES
 ('C001', 'Tan Ah Kow', 'Kow', '800101-01-1234', '1 Jalan Satu', 'Taman Dua', 'Kuala Lumpur', '03-1111', '03-2222', '012-333', NULL, 'D:\LoanPhoto\c001.jpg', '2026-11-02', 13500, 12345.5),
-('C002', 'Lim Mei Ling', 'Ling', '820202-02-2222', '2 Jalan Dua', NULL, NULL, NULL, NULL, NULL, NULL, '', '2026-11-03', 0, 0);
+('C002', 'Lim Mei Ling', 'Ling', '820202-02-2222', '2 Jalan Dua', NULL, NULL, NULL, NULL, NULL, NULL, NULL, '2026-11-03', 0, 0);
 INSERT INTO CustMast (CustID, CustName, CustNIC, TrxDate, TotLoan, TotLoanBal) VALUES
 ('C101', 'Lee Ali', '900101-01-0001', '2026-10-01', 1000, 500), ('C102', 'Lee Bala', '900101-01-0002', '2026-10-01', 1000, 500),
 ('C103', 'Lee Chong', '900101-01-0003', '2026-10-01', 1000, 500), ('C104', 'Lee Devi', '900101-01-0004', '2026-10-01', 1000, 500),
@@ -20,6 +20,9 @@ INSERT INTO CustMast (CustID, CustName, CustNIC, TrxDate, TotLoan, TotLoanBal) V
 ('C107', 'Lee Gopal', '900101-01-0007', '2026-10-01', 1000, 500), ('C108', 'Lee Hock', '900101-01-0008', '2026-10-01', 1000, 500),
 ('C109', 'Lee Ismail', '900101-01-0009', '2026-10-01', 1000, 500), ('C110', 'Lee Jaya', '900101-01-0010', '2026-10-01', 1000, 500),
 ('C111', 'Lee Kumar', '900101-01-0011', '2026-10-01', 1000, 500), ('C112', 'Lee Lina', '900101-01-0012', '2026-10-01', 1000, 500);
+-- 41 customers named Yap 1 to Yap 41: three pages of 20.
+WITH n(i) AS (SELECT 1 UNION ALL SELECT i + 1 FROM n WHERE i < 41)
+INSERT INTO CustMast (CustID, CustName, TrxDate, TotLoan, TotLoanBal) SELECT 'C2' || i, 'Yap ' || i, '2026-10-01', 0, 0 FROM n;
 INSERT INTO LoanMast (LoanID, CustID, CompCode, TrxDate, LoanAmt, PayOutAmt, LoanAmt2, LoanBal, LoanTerm, LoanTypeID, Memo1, Memo2, Memo3, Memo4, Memo5, LoanGroupID, OldLoanCode) VALUES
 ('L001', 'C001', 'KL', '2026-11-02', 10000, 9500, 11000.5, 8345.5, 12, 'PL', 'first memo', 'm2', 'm3', 'm4', 'm5', 'ACTIVE', 'OLD1'),
 ('L002', 'C001', 'PG', '2026-11-20', 3500, 3400, 3600, 4000, 6, 'HP', 'second loan', NULL, NULL, NULL, NULL, 'ACTIVE', 'OLD2');

@@ -123,8 +123,8 @@ Public Class customers
 
     End Sub
     Private Sub RetrieveCustRecord()
-        CustName.Text = myDataSet.Tables("CustMast").Rows(0).Item("CustName")
-        CustNickName.Text = myDataSet.Tables("CustMast").Rows(0).Item("CustNickName")
+        CustName.Text = NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustName"))
+        CustNickName.Text = NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustNickName"))
         CustAdd1.Text = NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustAdd1")) & Chr(10)
         CustAdd1.Text = CustAdd1.Text & NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustAdd2")) & Chr(10)
         CustAdd1.Text = CustAdd1.Text & NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustAdd3"))
@@ -133,7 +133,7 @@ Public Class customers
         CustHP1.Text = NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustHp1"))
         CustHP2.Text = NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("CustHP2"))
         'Check whether the customer has photo or not
-        If myDataSet.Tables("CustMast").Rows(0).Item("Pic1") <> "" Then
+        If NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("Pic1")) <> "" Then
             LoanImg.ImageUrl = "/photo/" & Right(NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("Pic1")), Len(NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("Pic1"))) - (InStrRev(NoNullStr(myDataSet.Tables("CustMast").Rows(0).Item("Pic1")), "Photo") + (5)))
             LoanImg.Height = 100
             ViewImg.NavigateUrl = LoanImg.ImageUrl
@@ -470,7 +470,7 @@ Public Class customers
             If da.HasRows Then
                 da.Read()
                 iRecCount = da.Item(0)
-                Page = Math.Round((CInt(da.Item(0)) / PageControl.Text) + 0.45, 0)
+                Page = Math.Ceiling(CInt(da.Item(0)) / PageControl.Text)
                 Me.Page.Header.Title = iRecCount & " search result for (" & txtSearch.Text & ") " & iRecCount
             Else
                 iRecCount = 0

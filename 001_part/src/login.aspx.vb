@@ -4,6 +4,8 @@ Partial Public Class login
 
     Inherits System.Web.UI.Page
     Dim cString As String = System.Configuration.ConfigurationSettings.AppSettings("ConnectionString").ToString
+    Dim AdminUserID As String = System.Configuration.ConfigurationSettings.AppSettings("AdminUserID").ToString
+    Dim AdminPassword As String = System.Configuration.ConfigurationSettings.AppSettings("AdminPassword").ToString
     Dim myConnection As SqlConnection
     Dim mySqlDataAdapter As SqlDataAdapter
     Dim SelectCmdString As String
@@ -17,12 +19,12 @@ Partial Public Class login
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        If UserIDTxt.Text = "ADMIN" And PassTxt.Text = "adminpassword" Then
+        If UserIDTxt.Text = AdminUserID And PassTxt.Text = AdminPassword Then
 
             Session("ActUserLevel") = "5"
             Session("LoanID") = ""
             Session("gcc") = "HQ"
-            Session("UserID") = "ADMIN"
+            Session("UserID") = AdminUserID
             Session("UserName") = "Admin"
             Session("Special") = "0"
             Session("LoanID") = ""
@@ -91,7 +93,7 @@ Partial Public Class login
                 End If
 
             Catch ex As Exception
-                errTxt.Text = "Invalid User ID or Password"
+                errTxt.Text = "An error occurred during login"
             Finally
 
             End Try
