@@ -131,6 +131,10 @@ Public Class GlobalFunction
 
                     PageControlFrom.Text = CInt(PageControlFrom.Text) - CurrentControlValue
                     PageControlTo.Text = CInt(PageControlTo.Text) - CurrentControlValue
+                If CInt(PageControlFrom.Text) < 0 Then
+                    PageControlFrom.Text = 0
+                    PageControlTo.Text = CurrentControlValue
+                End If
 
         End Select
 
