@@ -345,7 +345,7 @@ Public Class customers
         RItm = CInt(RefItmNo.Text) - 1
         RetrieveReferrer(RItm)
     End Sub
-    Protected Sub Button7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnCustSearch.Click
+    Protected Sub BtnCustSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnCustSearch.Click
         ResetSearch()
         If Panel1.Visible = False Then
             Panel1.Visible = True
