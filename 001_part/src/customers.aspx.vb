@@ -411,8 +411,6 @@ Public Class customers
         Dim ds As New DataSet
         Dim da As SqlDataAdapter
 
-        Dim tmpSearch As String = Replace(txtSearch.Text, "'", "''")
-
         SelectStmt = "SELECT * FROM ("
         SelectStmt &= "SELECT row_number() over (ORDER BY CustName) as [#],CustID as [Customer ID],CustName as [Name],"
         SelectStmt &= "CustNIC as [New IC],convert(char(10),TrxDate,105) as [Date],"
@@ -457,8 +455,6 @@ Public Class customers
         cm = cn.CreateCommand
         ddPage.Items.Clear()
         ddPage.Items.Add(New ListItem("Page 1", 1))
-
-        Dim tmpSearch As String = Replace(txtSearch.Text, "'", "''")
 
         Try
             cn.Open()
