@@ -292,23 +292,23 @@ Public Class customers
         errTxt.Text = ""
     End Sub
     Private Sub RetrieveReferrer(ByVal RItm As Integer)
-        Dim pas As Integer = RItm - 1
+        Dim i As Integer = RItm - 1
         Try
             SelectCmdString = "Select * from RefererMast where CustID=" & RepStr(CustID.Text) & " order by RefererName"
             mySqlDataAdapter = New SqlDataAdapter(SelectCmdString, myConnection)
             mySqlDataAdapter.Fill(myDataSet, "RefererMast")
-            RefererName.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(1))
-            RefererNIC.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(2))
-            RefererOIC.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(3))
-            RefererRelationship.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(4))
-            RefererComp.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(5))
-            RefererCompBiz.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(6))
-            RefererCompPos.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(7))
-            RefererCompIncome.Text = NoNullCur(myDataSet.Tables("RefererMast").Rows(pas).Item(8))
-            RefererCompAdd1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(9) & Chr(13) & Chr(10) & myDataSet.Tables("RefererMast").Rows(pas).Item(10) & Chr(13) & Chr(10) & myDataSet.Tables("RefererMast").Rows(pas).Item(11))
-            RefererCompTel1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(12))
-            RefererCompFax1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(13))
-            RefererHP1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(pas).Item(14))
+            RefererName.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(1))
+            RefererNIC.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(2))
+            RefererOIC.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(3))
+            RefererRelationship.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(4))
+            RefererComp.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(5))
+            RefererCompBiz.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(6))
+            RefererCompPos.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(7))
+            RefererCompIncome.Text = NoNullCur(myDataSet.Tables("RefererMast").Rows(i).Item(8))
+            RefererCompAdd1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(9) & Chr(13) & Chr(10) & myDataSet.Tables("RefererMast").Rows(i).Item(10) & Chr(13) & Chr(10) & myDataSet.Tables("RefererMast").Rows(i).Item(11))
+            RefererCompTel1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(12))
+            RefererCompFax1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(13))
+            RefererHP1.Text = NoNullStr(myDataSet.Tables("RefererMast").Rows(i).Item(14))
             RefItmNo.Text = RItm
             If RefItmNo.Text <= 1 Then RefBackBtn.Enabled = False Else RefBackBtn.Enabled = True
             RefRec.Text = myDataSet.Tables("RefererMast").Rows.Count
