@@ -446,9 +446,9 @@ Public Class customers
     End Function
     Private Function GetAllRecord() As Integer
         Dim cn As New SqlConnection(cString)
-        Dim da As SqlDataReader
+        Dim dr As SqlDataReader
         Dim iRecCount As Integer
-        Dim Page As Integer
+        Dim PageCount As Integer
         Dim cm As SqlCommand
         Dim i As Integer
 
@@ -459,22 +459,21 @@ Public Class customers
         Try
             cn.Open()
             cm.Connection = cn
-            Dim sql As String = "SELECT COUNT(CustID) FROM CustMast WHERE (CustID LIKE '%" & RepStrS(txtSearch.Text) & "%') OR (CustName LIKE '%" & RepStrS(txtSearch.Text) & "%') OR (CustNIC LIKE '%" & RepStrS(txtSearch.Text) & "%')"
-            cm.CommandText = sql
-            da = cm.ExecuteReader()
+            cm.CommandText = "SELECT COUNT(CustID) FROM CustMast WHERE (CustID LIKE '%" & RepStrS(txtSearch.Text) & "%') OR (CustName LIKE '%" & RepStrS(txtSearch.Text) & "%') OR (CustNIC LIKE '%" & RepStrS(txtSearch.Text) & "%')"
+            dr = cm.ExecuteReader()
 
-            If da.HasRows Then
-                da.Read()
-                iRecCount = da.Item(0)
-                Page = Math.Ceiling(CInt(da.Item(0)) / PageControl.Text)
+            If dr.HasRows Then
+                dr.Read()
+                iRecCount = dr.Item(0)
+                PageCount = Math.Ceiling(CInt(dr.Item(0)) / PageControl.Text)
                 Me.Page.Header.Title = iRecCount & " search result for (" & txtSearch.Text & ") " & iRecCount
             Else
                 iRecCount = 0
-                Page = 1
+                PageCount = 1
                 Me.Page.Header.Title = "no result for (" & txtSearch.Text & ")"
             End If
 
-            For i = 2 To Page
+            For i = 2 To PageCount
                 ddPage.Items.Add(New ListItem("Page " & i, i))
             Next
             If CInt(txtCurrPage.Text) <= ddPage.Items.Count - 1 Then
