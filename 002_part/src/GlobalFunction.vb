@@ -11,10 +11,7 @@ Public Class GlobalFunction
 
 #Region "Common Function"
     Public Shared Function RepStr(ByRef sSql As String) As String
-        Dim strSQL As String
-        strSQL = "'" & Replace(sSql, "'", "''") & "'"
-
-        RepStr = strSQL
+        RepStr = "'" & Replace(sSql, "'", "''") & "'"
     End Function
 
     Public Shared Function RepCur(ByRef sSql As String) As String
@@ -23,7 +20,6 @@ Public Class GlobalFunction
         Else
             RepCur = Replace(sSql, ",", "")
         End If
-        RepCur = RepCur.ToString()
     End Function
 
     Public Shared Function RepStrS(ByVal sSql As String) As String
@@ -41,7 +37,6 @@ Public Class GlobalFunction
             TempDate = CDate(sSql)
             RepDate = "'" & TempDate.ToString("yyyy-MM-dd") & "'"
         End If
-        RepDate = RepDate.ToString()
     End Function
 
     Public Shared Function NoNullStr(ByRef sSql As Object) As String
@@ -88,16 +83,14 @@ Public Class GlobalFunction
 
     Public Shared Function getPassword(ByVal sPassword As String) As String
         Dim b As Byte()
-        Dim temp As String
-        Dim used As New System.Security.Cryptography.MD5CryptoServiceProvider()
-        b = used.ComputeHash(System.Text.Encoding.Default.GetBytes(sPassword))
+        Dim md5 As New System.Security.Cryptography.MD5CryptoServiceProvider()
+        b = md5.ComputeHash(System.Text.Encoding.Default.GetBytes(sPassword))
         Dim strB As New System.Text.StringBuilder()
         Dim i As Integer
         For i = 0 To b.Length - 1
             strB.Append(b(i).ToString("x2"))
         Next
-        temp = strB.ToString()
-        Return temp
+        Return strB.ToString()
 
     End Function
 
