@@ -122,8 +122,8 @@ Public Class GlobalFunction
                     PageControlTo.Text = CInt(PageControlTo.Text) + CurrentControlValue
                 End While
 
-                    PageControlFrom.Text = CInt(PageControlFrom.Text) - CurrentControlValue
-                    PageControlTo.Text = CInt(PageControlTo.Text) - CurrentControlValue
+                PageControlFrom.Text = CInt(PageControlFrom.Text) - CurrentControlValue
+                PageControlTo.Text = CInt(PageControlTo.Text) - CurrentControlValue
                 If CInt(PageControlFrom.Text) < 0 Then
                     PageControlFrom.Text = 0
                     PageControlTo.Text = CurrentControlValue
