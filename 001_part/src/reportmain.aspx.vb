@@ -167,7 +167,6 @@ Partial Public Class reportmain
     Private Sub GetData()
         Dim cn As New SqlConnection(cString)
         Dim dr As SqlDataReader
-        Dim i As Integer
         Dim cmd As SqlCommand
         Dim cSQL As String = ""
         cmd = cn.CreateCommand()
@@ -182,12 +181,8 @@ Partial Public Class reportmain
             cSQL = "SELECT CompCode FROM CompMast ORDER BY CompCode"
             cmd.CommandText = cSQL
             dr = cmd.ExecuteReader()
-            ' The counter i is set and incremented in each loop but is never read; the list order
-            ' comes from the ORDER BY clause.
-            i = 1
             Do While dr.Read
                 List1.Items.Add(dr("CompCode"))
-                i += 1
             Loop
             dr.Dispose()
         End If
@@ -195,60 +190,48 @@ Partial Public Class reportmain
         cSQL = "SELECT LoanTypeID FROM LoanTypeMast ORDER BY LoanTypeID"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List2.Items.Add(dr("LoanTypeID"))
-            i += 1
         Loop
         dr.Dispose()
 
         cSQL = "SELECT AdvertiseID FROM AdvertiseMast ORDER BY AdvertiseID"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List3.Items.Add(dr("AdvertiseID"))
-            i += 1
         Loop
         dr.Dispose()
 
         cSQL = "SELECT LoanGroupID FROM LoanGroupMast ORDER BY LoanGroupID"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List4.Items.Add(dr("LoanGroupID"))
-            i += 1
         Loop
         dr.Dispose()
 
         cSQL = "SELECT CompCatCode FROM CampanyCategory ORDER BY CompCatCode"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List5.Items.Add(dr("CompCatCode"))
-            i += 1
         Loop
         dr.Dispose()
 
         cSQL = "SELECT CustRaceID FROM CustRaceMast ORDER BY CustRaceID"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List6.Items.Add(dr("CustRaceID"))
-            i += 1
         Loop
         dr.Dispose()
 
         cSQL = "SELECT AreaCode FROM AreaMast ORDER BY AreaCode"
         cmd.CommandText = cSQL
         dr = cmd.ExecuteReader()
-        i = 1
         Do While dr.Read
             List7.Items.Add(dr("AreaCode"))
-            i += 1
         Loop
         dr.Dispose()
 
