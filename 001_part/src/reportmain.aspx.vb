@@ -168,7 +168,6 @@ Partial Public Class reportmain
         Dim cn As New SqlConnection(cString)
         Dim dr As SqlDataReader
         Dim cmd As SqlCommand
-        Dim cSQL As String = ""
         cmd = cn.CreateCommand()
 
         cn.Open()
@@ -178,8 +177,7 @@ Partial Public Class reportmain
         If Session("ActUserLevel") < 4 Then
             List1.Items.Add(Session("gcc"))
         Else
-            cSQL = "SELECT CompCode FROM CompMast ORDER BY CompCode"
-            cmd.CommandText = cSQL
+            cmd.CommandText = "SELECT CompCode FROM CompMast ORDER BY CompCode"
             dr = cmd.ExecuteReader()
             Do While dr.Read
                 List1.Items.Add(dr("CompCode"))
@@ -187,48 +185,42 @@ Partial Public Class reportmain
             dr.Dispose()
         End If
 
-        cSQL = "SELECT LoanTypeID FROM LoanTypeMast ORDER BY LoanTypeID"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT LoanTypeID FROM LoanTypeMast ORDER BY LoanTypeID"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List2.Items.Add(dr("LoanTypeID"))
         Loop
         dr.Dispose()
 
-        cSQL = "SELECT AdvertiseID FROM AdvertiseMast ORDER BY AdvertiseID"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT AdvertiseID FROM AdvertiseMast ORDER BY AdvertiseID"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List3.Items.Add(dr("AdvertiseID"))
         Loop
         dr.Dispose()
 
-        cSQL = "SELECT LoanGroupID FROM LoanGroupMast ORDER BY LoanGroupID"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT LoanGroupID FROM LoanGroupMast ORDER BY LoanGroupID"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List4.Items.Add(dr("LoanGroupID"))
         Loop
         dr.Dispose()
 
-        cSQL = "SELECT CompCatCode FROM CampanyCategory ORDER BY CompCatCode"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT CompCatCode FROM CampanyCategory ORDER BY CompCatCode"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List5.Items.Add(dr("CompCatCode"))
         Loop
         dr.Dispose()
 
-        cSQL = "SELECT CustRaceID FROM CustRaceMast ORDER BY CustRaceID"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT CustRaceID FROM CustRaceMast ORDER BY CustRaceID"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List6.Items.Add(dr("CustRaceID"))
         Loop
         dr.Dispose()
 
-        cSQL = "SELECT AreaCode FROM AreaMast ORDER BY AreaCode"
-        cmd.CommandText = cSQL
+        cmd.CommandText = "SELECT AreaCode FROM AreaMast ORDER BY AreaCode"
         dr = cmd.ExecuteReader()
         Do While dr.Read
             List7.Items.Add(dr("AreaCode"))
