@@ -33,9 +33,7 @@ Public Class GlobalFunction
         If sSql = "" Then
             RepDate = "null"
         Else
-            Dim TempDate As Date
-            TempDate = CDate(sSql)
-            RepDate = "'" & TempDate.ToString("yyyy-MM-dd") & "'"
+            RepDate = "'" & CDate(sSql).ToString("yyyy-MM-dd") & "'"
         End If
     End Function
 
